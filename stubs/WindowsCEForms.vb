@@ -1,0 +1,21 @@
+' Stand-in for the phone's display setting (Microsoft.WindowsCE.Forms, part of the host):
+' it keeps the orientation it is given and prints it to standard output.
+Namespace Microsoft.WindowsCE.Forms
+	Public Enum ScreenOrientation
+		Angle0
+		Angle90
+		Angle180
+		Angle270
+	End Enum
+
+	Public Class SystemSettings
+		Private Shared orientation As ScreenOrientation
+
+		Public Shared WriteOnly Property ScreenOrientation As ScreenOrientation
+			Set(value As ScreenOrientation)
+				orientation = value
+				Console.WriteLine("ScreenOrientation = " & value.ToString())
+			End Set
+		End Property
+	End Class
+End Namespace
