@@ -45,13 +45,13 @@ Public Class ProgramTests
 		Dim installed As RegistryKey = Registry.CurrentUser.CreateSubKey(LoaderKey)
 		installed.SetValue("InstalledDir", folder & "/")
 		installed.Close()
-		Registry.CurrentUser.CreateSubKey(RotatorKey).Close()
+		' The rotator's own key is left for it to create, as on a first run.
 		Tilt("0 0 9.8")
 		Start("GRotatorLoader.exe").WaitForExit()
 		Dim id As Object = Nothing
 		Assert.True(SpinWait.SpinUntil(Function()
 			Using settings As RegistryKey = Registry.CurrentUser.OpenSubKey(RotatorKey)
-				id = settings.GetValue("ProcessId")
+				id = settings?.GetValue("ProcessId")
 			End Using
 			Return id IsNot Nothing
 		End Function, 10000))

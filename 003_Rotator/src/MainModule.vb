@@ -5,7 +5,7 @@ Module MainModule
 
 	Sub Main()
 	' Main function	
-		Dim appprops As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\caltetec\G-Rotator", True)
+		Dim appprops As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\caltetec\G-Rotator")
 		Try
 			' Str puts a leading space before a positive number, so the stored id reads like "
 			' 1234".
