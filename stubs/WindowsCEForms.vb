@@ -1,5 +1,5 @@
 ' Stand-in for the phone's display setting (Microsoft.WindowsCE.Forms, part of the host):
-' it keeps the orientation it is given and prints it to standard output.
+' it prints each orientation it is given to standard output.
 Namespace Microsoft.WindowsCE.Forms
 	Public Enum ScreenOrientation
 		Angle0
@@ -9,11 +9,8 @@ Namespace Microsoft.WindowsCE.Forms
 	End Enum
 
 	Public Class SystemSettings
-		Private Shared orientation As ScreenOrientation
-
 		Public Shared WriteOnly Property ScreenOrientation As ScreenOrientation
 			Set(value As ScreenOrientation)
-				orientation = value
 				Console.WriteLine("ScreenOrientation = " & value.ToString())
 			End Set
 		End Property
