@@ -15,7 +15,7 @@ Module MainModule
 		MsgBox(ex.Message)
 		End If
 		End Try
-		Dim gVector As New HTCGSensor
+		Dim gSensor As New HTCGSensor
 		Dim x,y,z as Single
 		x = 0
 		y = 0
@@ -25,9 +25,9 @@ Module MainModule
 		appprops.Close()
 		appprops = Nothing
 		Do
-			x = gVector.GetGVector.X
-			y = gVector.GetGVector.Y
-			z = gVector.GetGVector.Z
+			x = gSensor.GetGVector.X
+			y = gSensor.GetGVector.Y
+			z = gSensor.GetGVector.Z
 			' Tilt must pass the threshold in either direction: with 7, x above 7 or below -7.
 			If x > sensitivity Then
 				Try
