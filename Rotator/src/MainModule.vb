@@ -7,8 +7,8 @@ Module MainModule
 	' Main function	
 		Dim appprops As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\caltetec\G-Rotator")
 		Try
-			' Str puts a leading space before a positive number, so the stored id reads like "
-			' 1234".
+			' Str puts a leading space before a positive number, so the stored id reads
+			' like " 1234".
 			appprops.SetValue("ProcessId", Str(System.Diagnostics.Process.GetCurrentProcess.Id))
 		Catch ex As Exception
 		If MsgBox("Could not access G-Rotator settings. Would you like to view details of this error?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Critical, "Error") = MsgBoxResult.Yes  Then
